@@ -698,12 +698,12 @@ Public Class ReplayManager
                         ' and shifted to 0-based indexes here.
                         B = Replay.Teams(Integer.Parse(A.Substring(1, A.IndexOf(".") - 1)) - 1).Item(Integer.Parse(A.Substring(A.IndexOf(".") + 1)) - 1).Name
                     ElseIf A.StartsWith("r") Then
-                        B = Replay.Teams(Integer.Parse(A.Substring(1, A.IndexOf(".") - 1)) - 1).Item(Integer.Parse(A.Substring(A.IndexOf(".") + 1)) - 1).Race()
+                        B = Replay.Teams(Integer.Parse(A.Substring(1, A.IndexOf(".") - 1)) - 1).Item(Integer.Parse(A.Substring(A.IndexOf(".") + 1)) - 1).Race
                     ElseIf A.StartsWith("s") Then
                         ' Tokens starting with "s" expect a two-letter prefix such as "sr". So
                         ' "sr2.1" reads team 2, player 1 and keeps only the first character of the
                         ' race.
-                        B = Replay.Teams(Integer.Parse(A.Substring(2, A.IndexOf(".") - 2)) - 1).Item(Integer.Parse(A.Substring(A.IndexOf(".") + 1)) - 1).Race().Chars(0)
+                        B = Replay.Teams(Integer.Parse(A.Substring(2, A.IndexOf(".") - 2)) - 1).Item(Integer.Parse(A.Substring(A.IndexOf(".") + 1)) - 1).Race.Chars(0)
                     ElseIf A = "g" Then
                         B = Replay.Game()
                     ElseIf A = "gn" Then
