@@ -77,8 +77,8 @@ Public Class ReplayBrowserForm
     ''' Appends one line and colours it, the way ChatlogForm colours its names.
     ''' </summary>
     Private Sub AddLine(ByVal Text As String, ByVal LineColor As Color)
+        rtbDetails.SelectionStart = rtbDetails.TextLength
         rtbDetails.AppendText(Text & Chr(13) & Chr(10))
-        rtbDetails.SelectionStart = rtbDetails.Text.Length - Text.Length - 1
         rtbDetails.SelectionLength = Text.Length
         rtbDetails.SelectionColor = LineColor
     End Sub

@@ -409,11 +409,15 @@ Public Class ReplayManager
 
     Private Shared Function LoadReplay(ByVal Filename As String) As Boolean
 
-        If AccountPriority = True Then
-            Replay = New FileReplay(Filename, Account)
-        Else
-            Replay = New FileReplay(Filename)
-        End If
+        Try
+            If AccountPriority = True Then
+                Replay = New FileReplay(Filename, Account)
+            Else
+                Replay = New FileReplay(Filename)
+            End If
+        Catch
+            Return False
+        End Try
 
         Return True
 
@@ -645,7 +649,8 @@ Public Class ReplayManager
                         ' fails.
                         Dim rkReg As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Replay Manager\Replay Saver", True)
                         If rkReg Is Nothing Then rkReg = Registry.CurrentUser.CreateSubKey("Software\Replay Manager\Replay Saver")
-                        Select Case Replay.GameType
+                        ' A custom game filed under its own patterns takes the custom counter.
+                        Select Case If(Replay.CustomGame And TreatCustomGamesAsLadderGames = "2", "Custom Game", Replay.GameType)
                             Case "1on1"
                                 B = rkReg.GetValue("ID1on1", "1")
                                 rkReg.SetValue("ID1on1", (Integer.Parse(B) + 1).ToString())

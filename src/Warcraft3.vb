@@ -207,7 +207,7 @@ Public Class FileReplay
                     If _Player.Time / 1000 / 60 > 3 Then _Player.APM = CInt(_Player.TotalActions / (_Player.Time / 60000 - 3))
                     If _Filename = "" Then _Filename &= _Player.Name & " (" & _Player.Race(0) & ")" Else _Filename &= " " & _Player.Name & " (" & _Player.Race(0) & ")"
                 Next
-                If _Team Is _Teams(_Teams.Count - 1) Then _Filename &= ".w3g" Else _Filename &= " vs "
+                If _Team Is _Teams(_Teams.Count - 1) Then _Filename &= ".w3g" Else _Filename &= " vs"
                 If _GameType = "" Then _GameType = _Team.Count.ToString Else _GameType &= "on" & _Team.Count.ToString
             Next
             If _Teams.Count <> 2 OrElse _Teams(0).Count <> _Teams(1).Count Then _GameType = "FFA"
