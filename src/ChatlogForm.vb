@@ -18,38 +18,24 @@ Public Class ChatlogForm
         Dim chatMsg As ChatMessage
         For Each chatMsg In Replay.ChatMessages
 
+            ' Each part takes the colour set at the caret, which stays at the end of the text:
+            ' the label and the message white, the name the player's colour. Other modes get no
+            ' label.
+            rtbChatlog.SelectionColor = Color.White
             Select Case chatMsg.ChatMode
                 Case 0
                     rtbChatlog.AppendText("[All] ")
-                    ' The selection length is the label's length ("[All] " is 6), so only the
-                    ' label is turned white below. Other modes get no label.
-                    rtbChatlog.SelectionStart = rtbChatlog.Text.Length - 6
-                    rtbChatlog.SelectionLength = 6
                 Case 1
                     rtbChatlog.AppendText("[Allies] ")
-                    rtbChatlog.SelectionStart = rtbChatlog.Text.Length - 9
-                    rtbChatlog.SelectionLength = 9
                 Case 2
                     rtbChatlog.AppendText("[Observers] ")
-                    rtbChatlog.SelectionStart = rtbChatlog.Text.Length - 12
-                    rtbChatlog.SelectionLength = 12
             End Select
 
-            rtbChatlog.SelectionColor = Color.White
-
+            rtbChatlog.SelectionColor = chatMsg.Player.Color
             rtbChatlog.AppendText(chatMsg.Player.Name)
 
-            ' Selects just the name that was appended, so it takes the player's colour.
-            rtbChatlog.SelectionStart = rtbChatlog.Text.Length - chatMsg.Player.Name.Length
-            rtbChatlog.SelectionLength = chatMsg.Player.Name.Length
-            rtbChatlog.SelectionColor = chatMsg.Player.Color
-
-            rtbChatlog.AppendText(": " & chatMsg.Message & Chr(13) & Chr(10))
-            ' The box keeps the line break as one character, so the appended text is the
-            ' message plus 3. For "gg" that selects 5 characters: ": gg" and the break.
-            rtbChatlog.SelectionStart = rtbChatlog.Text.Length - chatMsg.Message.Length - 3
-            rtbChatlog.SelectionLength = chatMsg.Message.Length + 3
             rtbChatlog.SelectionColor = Color.White
+            rtbChatlog.AppendText(": " & chatMsg.Message & Chr(13) & Chr(10))
         Next
 
         ' Clears the selection so the log opens at the top with nothing highlighted.

@@ -74,13 +74,11 @@ Public Class ReplayBrowserForm
     End Sub
 
     ''' <summary>
-    ''' Appends one line and colours it, the way ChatlogForm colours its names.
+    ''' Appends one line in the colour set at the caret, the way ChatlogForm colours its parts.
     ''' </summary>
     Private Sub AddLine(ByVal Text As String, ByVal LineColor As Color)
-        rtbDetails.SelectionStart = rtbDetails.TextLength
-        rtbDetails.AppendText(Text & Chr(13) & Chr(10))
-        rtbDetails.SelectionLength = Text.Length
         rtbDetails.SelectionColor = LineColor
+        rtbDetails.AppendText(Text & Chr(13) & Chr(10))
     End Sub
 
     Private Sub btnChatlog_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnChatlog.Click
