@@ -440,8 +440,9 @@ Public Class ReplayManager
         End If
         If rkReg IsNot Nothing Then
             ' Booleans are stored as the strings "True" and "False" and compared exactly, so any
-            ' other text reads as False.
-            Enabled = rkReg.GetValue("Enabled", "True") = "True"
+            ' other text reads as False. Without a game folder the saver stays disabled, as in the
+            ' Else branch.
+            Enabled = rkReg.GetValue("Enabled", "True") = "True" And Wc3Folder <> ""
             DateFormat = CStr(rkReg.GetValue("DateFormat", "0"))
             ' These defaults must match the ones in the Else branch, which apply when no settings
             ' key exists.

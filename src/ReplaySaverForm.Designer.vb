@@ -565,6 +565,7 @@ Partial Class ReplaySaverForm
         'ReplaySaverForm
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.AutoScale = False
         Me.ClientSize = New System.Drawing.Size(442, 568)
         Me.Controls.Add(Me.btnOK)
         Me.Controls.Add(Me.btnCancel)
