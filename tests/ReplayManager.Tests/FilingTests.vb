@@ -1,11 +1,6 @@
 Imports Microsoft.Win32
 
-<Collection("Program")>
-Public Class FilingTests
-
-    Public Sub New()
-        Games.Reset()
-    End Sub
+Partial Public Class ProgramTests
 
     <Fact>
     Public Sub DefaultPatternsFileEachGameTypeWithItsOwnCounter()
@@ -78,16 +73,16 @@ Public Class FilingTests
 
     <Fact>
     Public Sub AutostartWritesAndRemovesItsRunValue()
-        Dim Machine As MenuItem = Games.Menu.MenuItems(3), User As MenuItem = Games.Menu.MenuItems(4)
+        Dim Machine As MenuItem = Games.Icon.ContextMenu.MenuItems(3), User As MenuItem = Games.Icon.ContextMenu.MenuItems(4)
         Dim RunKey As String = "Software\Microsoft\Windows\CurrentVersion\Run"
-        Machine.PerformClick()
-        Assert.Equal(Application.ExecutablePath, Registry.LocalMachine.OpenSubKey(RunKey).GetValue("Replay Manager"))
-        User.PerformClick()
+        Games.Click(3)
+        Assert.Equal(Application.ExecutablePath, Games.WaitFor(Function() Registry.LocalMachine.OpenSubKey(RunKey).GetValue("Replay Manager")))
+        Games.Click(4)
+        Assert.Equal(Application.ExecutablePath, Games.WaitFor(Function() Registry.CurrentUser.OpenSubKey(RunKey).GetValue("Replay Manager")))
         Assert.Equal({False, True}, {Machine.Checked, User.Checked})
         Assert.Null(Registry.LocalMachine.OpenSubKey(RunKey).GetValue("Replay Manager"))
-        Assert.Equal(Application.ExecutablePath, Registry.CurrentUser.OpenSubKey(RunKey).GetValue("Replay Manager"))
-        User.PerformClick()
-        Assert.False(User.Checked)
+        Games.Click(4)
+        Games.WaitFor(Function() Not User.Checked)
         Assert.Null(Registry.CurrentUser.OpenSubKey(RunKey).GetValue("Replay Manager"))
     End Sub
 
