@@ -6,12 +6,12 @@ Public Class ReplayBrowserForm
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        Me.Wc3Folder = Wc3Folder
+        ' The replay folder holds all the browser lists; the game folder is not needed.
         Me.ReplayFolder = ReplayFolder
 
     End Sub
 
-    Private Wc3Folder, ReplayFolder As String
+    Private ReplayFolder As String
     Private Replay As FileReplay
 
     Private Sub ReplayBrowserForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
