@@ -1,5 +1,5 @@
 ' Part of the game's stand-in: records a game as a replay file, laid out the way
-' FileReplay.LoadFromFile reads it, its data compressed with the machine's zlib.
+' FileReplay.LoadFromFile reads it, its text in UTF-8 and its data compressed with the machine's zlib.
 Imports System.Text
 
 ''' <summary>
@@ -48,7 +48,7 @@ Public Module ReplayWriter
                 W.Write(CByte(0))
                 ' 13 bytes of game settings, then the map's path and its creator.
                 Dim MapInfo As New List(Of Byte)(New Byte(12) {})
-                MapInfo.AddRange(Encoding.ASCII.GetBytes(Settings("map") & Chr(0) & Settings("creator") & Chr(0)))
+                MapInfo.AddRange(Encoding.UTF8.GetBytes(Settings("map") & Chr(0) & Settings("creator") & Chr(0)))
                 W.Write(EncodeMapInfo(MapInfo.ToArray()))
                 W.Write(Players.Count) : W.Write(If(Ladder, 1, 9)) : W.Write(0)
             Else
@@ -64,7 +64,7 @@ Public Module ReplayWriter
             S.Write(CByte(If(Player.Length > 6 AndAlso Player(6) = "computer", 1, 0)))
             S.Write(CByte(Player(2))) : S.Write(CByte(Player(3))) : S.Write(RaceFlag(Player(4)))
             If Version >= 3 Then S.Write(CByte(1))
-            If Version >= 8 Then S.Write(CByte(100))
+            If Version >= 7 Then S.Write(CByte(100))
         Next
         S.Write(0) : S.Write(CByte(0)) : S.Write(CByte(Players.Count))
         W.Write(CByte(&H19)) : W.Write(CShort(Slots.Length)) : W.Write(Slots.ToArray())
@@ -84,7 +84,7 @@ Public Module ReplayWriter
         WriteTimeBlock(W, 0, Block.ToArray())
         If Version >= 7 Then
             For Each Line As String() In Chat
-                Dim Text As Byte() = Encoding.ASCII.GetBytes(Line(2))
+                Dim Text As Byte() = Encoding.UTF8.GetBytes(Line(2))
                 W.Write(CByte(&H20)) : W.Write(CByte(Line(0))) : W.Write(CShort(Text.Length + 6))
                 W.Write(CByte(&H20)) : W.Write(CInt(Line(1))) : W.Write(Text) : W.Write(CByte(0))
             Next
@@ -132,7 +132,7 @@ Public Module ReplayWriter
     End Function
 
     Private Sub WriteString(ByVal W As BinaryWriter, ByVal Text As String)
-        W.Write(Encoding.ASCII.GetBytes(Text & Chr(0)))
+        W.Write(Encoding.UTF8.GetBytes(Text & Chr(0)))
     End Sub
 
     Private Sub WriteTimeBlock(ByVal W As BinaryWriter, ByVal TimeIncrement As Integer, ByVal Commands As Byte())
