@@ -91,6 +91,7 @@ Public Class FileReplay
                             Team = _Teams(c)
                             _Teams(c) = _Teams(0)
                             _Teams(0) = Team
+                            Exit For
                         End If
                     Next
                 Next
@@ -103,10 +104,10 @@ Public Class FileReplay
 
     Private Function LoadFromFile(ByVal Filename As String) As Boolean
 
-        Try
+        Dim _BinaryStream As IO.Stream
+        Dim MyBinaryReader As BinaryReader
 
-            Dim _BinaryStream As IO.Stream
-            Dim MyBinaryReader As BinaryReader
+        Try
 
             Try
                 _BinaryStream = New IO.FileStream(Filename, IO.FileMode.Open, IO.FileAccess.Read)
@@ -223,6 +224,10 @@ Public Class FileReplay
 
             Throw New Exception("Undefined error, replay file could be invalid.")
 
+        Finally
+
+            If _BinaryStream IsNot Nothing Then _BinaryStream.Close()
+
         End Try
 
         Return True
@@ -282,7 +287,7 @@ Public Class FileReplay
 
     Private Function GetMapInfo(ByRef DataStream As IO.Stream, ByRef DataReader As BinaryReader) As String
 
-        Dim BitByte, MapByte As Byte, ReadStart As Integer, MapString As String
+        Dim BitByte, MapByte As Byte, ReadStart As Integer, MapString As String, MapBytes As New List(Of Byte)
 
         DataStream.Position += 1
         MapString = "M"
@@ -292,15 +297,15 @@ Public Class FileReplay
             If ReadStart Mod 8 = 0 Then
                 MapByte = BitByte
             ElseIf (MapByte And CByte(2 ^ (ReadStart Mod 8))) > 0 Then
-                MapString &= Chr(BitByte)
+                MapBytes.Add(BitByte)
             Else
-                MapString &= Chr(BitByte - 1)
+                MapBytes.Add(BitByte - 1)
             End If
             BitByte = DataReader.ReadByte
             ReadStart += 1
         Loop
 
-        Return MapString
+        Return MapString & System.Text.Encoding.UTF8.GetString(MapBytes.ToArray())
 
     End Function
 
@@ -324,7 +329,7 @@ Public Class FileReplay
             _Players(PlayerIndex).Race = GetRace(DataReader.ReadByte)
             _Players(PlayerIndex).Random = _Players(PlayerIndex).Race = "Random"
             If _Version >= 3 Then _Players(PlayerIndex).AIStrength = GetAIStrength(DataStream, DataReader)
-            If _Version >= 8 Then _Players(PlayerIndex).Handicap = DataReader.ReadByte
+            If _Version >= 7 Then _Players(PlayerIndex).Handicap = DataReader.ReadByte
             If _Players(PlayerIndex).Observer Then _Observers.Add(_Players(PlayerIndex))
         Else
             Select Case _Version
@@ -638,11 +643,13 @@ Public Class FileReplay
                 Throw New ReplayException("Invalid data block, replay file could be invalid.")
             End If
 
+            Dim Result As Integer
             Try
-                Uncompress(DecompressedDataBlock(0), DecompressedDataBlockSize, DataBlock(0), DataBlockSize)
+                Result = Uncompress(DecompressedDataBlock(0), DecompressedDataBlockSize, DataBlock(0), DataBlockSize)
             Catch
                 Throw New ReplayException("Decompression Error, make sure zlib.dll is located in the same directory as the executable file.")
             End Try
+            If Result <> 0 Then Throw New ReplayException("Invalid data block, replay file could be invalid.")
 
             ReDim Preserve DecompressedStream(DecompressedStreamLen + DecompressedDataBlockSize - 1)
             Array.Copy(DecompressedDataBlock, 0, DecompressedStream, DecompressedStreamLen, DecompressedDataBlockSize)
@@ -890,7 +897,10 @@ Public MustInherit Class ReplayBase
                         _addedToTeam = True
                     End If
                 Next
-                If Not _addedToTeam Then _Teams(_Teams.Add(New PlayerCollection)).Add(_Player)
+                If Not _addedToTeam Then
+                    _Player.Team = _Teams(_Teams.Add(New PlayerCollection))
+                    _Player.Team.Add(_Player)
+                End If
             End If
         Next
     End Function

@@ -17,6 +17,13 @@ Public Class FileReplayTests
     End Sub
 
     <Fact>
+    Public Sub TextIsReadAsUtf8()
+        Dim Name As String = "Zo" & ChrW(235) & ChrW(26376)
+        Dim Replay As New FileReplay(Games.Write(Games.Header & "creator " & Name & vbLf & "player 1 " & Name & " 0 0 Human 0" & vbLf & "player 2 Moon 1 1 Orc 0" & vbLf & "chat 2 0 " & Name))
+        Assert.Equal({Name, Name, Name}, {Replay.CreatorName, Replay.Teams(0)(0).Name, Replay.ChatMessages(0).Message})
+    End Sub
+
+    <Fact>
     Public Sub TeamsObserversAndGameTypes()
         Dim Replay As New FileReplay(Games.Write(Games.TwoOnTwo))
         Assert.Equal("2on2", Replay.GameType)
@@ -46,6 +53,9 @@ Public Class FileReplayTests
         Assert.Equal({"RoC", 5, 0, True}, {Replay.Game, Replay.Version, Replay.Build, Replay.BNetTournament})
         Assert.Equal("Grubby (O) vs Moon (N).w3g", Replay.Filename)
         Assert.Equal(0, Replay.ChatMessages.Count)
+        ' From version 7 every slot holds a handicap.
+        Replay = New FileReplay(Games.Write(Games.OneOnOne & "version 7"))
+        Assert.Equal({"Grubby (O) vs Moon (N).w3g", "glhf"}, {Replay.Filename, Replay.ChatMessages(0).Message})
     End Sub
 
     <Fact>
@@ -53,6 +63,9 @@ Public Class FileReplayTests
         Dim Replay As New FileReplay(Games.Write(Games.TwoOnTwo), {"", "D", "", "", "", "", "", "", "", ""})
         Assert.Equal({"D", "C"}, {Replay.Teams(0)(0).Name, Replay.Teams(0)(1).Name})
         Assert.Equal({"A", "B"}, {Replay.Teams(1)(0).Name, Replay.Teams(1)(1).Name})
+        ' The account's team is larger than the first one.
+        Replay = New FileReplay(Games.Write(Games.Header & "player 1 A 0 0 Human 0" & vbLf & "player 2 B 1 1 Orc 0" & vbLf & "player 3 C 1 2 Undead 0"), {"B", "", "", "", "", "", "", "", "", ""})
+        Assert.Equal({"B", "C", "A"}, {Replay.Teams(0)(0).Name, Replay.Teams(0)(1).Name, Replay.Teams(1)(0).Name})
     End Sub
 
     <Fact>

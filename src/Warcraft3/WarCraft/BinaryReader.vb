@@ -9,13 +9,13 @@ Namespace Global.Warcraft3.WarCraft
         End Sub
 
         Public Overrides Function ReadString() As String
-            Dim ReadChar, Result As String
-            ReadChar = Chr(ReadByte)
-            Do Until ReadChar = Chr(0)
-                Result &= ReadChar
-                ReadChar = Chr(ReadByte)
+            Dim ReadChar As Byte, Result As New List(Of Byte)
+            ReadChar = ReadByte
+            Do Until ReadChar = 0
+                Result.Add(ReadChar)
+                ReadChar = ReadByte
             Loop
-            Return Result
+            Return System.Text.Encoding.UTF8.GetString(Result.ToArray())
         End Function
 
         Public Function ReadLittleEndianString() As String
