@@ -246,6 +246,8 @@ Public Class ReplayManager
                 rkReg.SetValue("Replay Manager", Application.ExecutablePath)
                 RunOnBootMachine = True
             Catch
+                ' A failed write leaves the item as the Run value was: checked only if it was set.
+                SystemTrayIcon.ContextMenu.MenuItems(3).Checked = RunOnBootMachine
                 RunOnBootMachine = False
             End Try
             ' Turning one autostart on turns the other off through its own handler, so at most one
@@ -270,6 +272,7 @@ Public Class ReplayManager
                 rkReg.SetValue("Replay Manager", Application.ExecutablePath)
                 RunOnBootUser = True
             Catch
+                SystemTrayIcon.ContextMenu.MenuItems(4).Checked = RunOnBootUser
                 RunOnBootUser = False
             End Try
 
@@ -382,7 +385,8 @@ Public Class ReplayManager
                 Try
                     ' Folder patterns are relative to the replay folder and may hold subfolders,
                     ' since CreateDirectory builds the whole path. A failed create or move is
-                    ' swallowed and LastReplay.w3g stays where it is.
+                    ' swallowed and LastReplay.w3g stays where it is, its write time kept, so it is
+                    ' not looked at again until the game writes a new one.
                     If Not Directory.Exists(Wc3Folder & "\replay\" & curFolder) Then Directory.CreateDirectory(Wc3Folder & "\replay\" & curFolder)
                     If Not File.Exists(Wc3Folder & "\replay\" & curFolder & "\" & curFilename & ".w3g") Then
                         File.Move(Wc3Folder & "\replay\" & "LastReplay.w3g", Wc3Folder & "\replay\" & curFolder & "\" & curFilename & ".w3g")
@@ -395,14 +399,14 @@ Public Class ReplayManager
                         File.Move(Wc3Folder & "\replay\" & "LastReplay.w3g", Wc3Folder & "\replay\" & curFolder & "\" & curFilename & "(" & Count.ToString() & ").w3g")
                     End If
                 Catch
+                    Exit Function
                 End Try
             Else
                 Exit Function
             End If
         End If
-        ' Cleared only after a move attempt, so the poll treats any LastReplay.w3g still present
-        ' as new. This must stay after CompileString, which reads CreationDate for the date
-        ' tokens.
+        ' Cleared after a move, so the poll treats the next LastReplay.w3g as new. This must stay
+        ' after CompileString, which reads CreationDate for the date tokens.
         CreationDate = Nothing
 
     End Function
@@ -639,8 +643,10 @@ Public Class ReplayManager
                 End If
             Loop
 
+            ' Scanning goes on behind each substituted text, so a "%" in a name is kept as it is.
+            Dim Expanded As Integer = 0
             Do While 1 <> 0
-                Dim Continue2 As Integer = S.IndexOf("%")
+                Dim Continue2 As Integer = S.IndexOf("%", Expanded)
                 If Continue2 >= 0 Then
                     Dim A As String = S.Substring(Continue2 + 1, S.IndexOf("%", Continue2 + 1) - Continue2 - 1)
                     Dim B As String = ""
@@ -671,6 +677,7 @@ Public Class ReplayManager
                                 B = rkReg.GetValue("IDCustom", "1")
                                 rkReg.SetValue("IDCustom", (Integer.Parse(B) + 1).ToString())
                         End Select
+                        rkReg.Close()
                         ' Pads to at least three digits, so "7" becomes "007" and "1234" stays
                         ' "1234". If the game type matched no case above, B is still empty, this
                         ' parse throws, and the error name is used.
@@ -723,6 +730,7 @@ Public Class ReplayManager
                     ' Tokens not matched above leave B empty, so an unknown %token% is removed
                     ' from the name.
                     S = S.Substring(0, Continue2) & B & S.Substring(Continue2 + A.Length + 2)
+                    Expanded = Continue2 + Len(B)
                 Else
                     Exit Do
                 End If

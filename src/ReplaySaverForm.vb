@@ -65,6 +65,7 @@ Public Class ReplaySaverForm
                 txtFilename.Text = FilenameFFA
                 lblID.Text = rsRegKey.GetValue("IDFFA", "1")
         End Select
+        rsRegKey.Close()
     End Sub
 
     Private Sub rdoCustom0_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rdoCustom0.CheckedChanged
@@ -200,6 +201,7 @@ Public Class ReplaySaverForm
             Case "FFA"
                 rsRegKey.SetValue("IDFFA", txtID.Text)
         End Select
+        rsRegKey.Close()
         ' The label is set from the text box and the registry is not read back.
         lblID.Text = txtID.Text
     End Sub
@@ -214,6 +216,7 @@ Public Class ReplaySaverForm
         End If
 
         rsRegKey.SetValue("IDCustom", txtIDCustom.Text)
+        rsRegKey.Close()
         lblIDCustom.Text = txtIDCustom.Text
 
     End Sub

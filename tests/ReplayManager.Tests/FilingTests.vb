@@ -35,6 +35,10 @@ Partial Public Class ProgramTests
         Assert.Equal(Left, Games.Play(Computer))
         Assert.Equal(Left, Games.Play(Games.OneOnOne & "custom"))
         Assert.Equal(Left, Games.Play("", Text.Encoding.ASCII.GetBytes("no replay" & Chr(0))))
+        ' A name that can't be a file is tried once, and takes one ID.
+        ReplayManager.Filename1on1 = "%id% %gn%"
+        Assert.Equal(Left, Games.Play(Games.OneOnOne & "name 1/2"))
+        Assert.Equal("2", Registry.CurrentUser.OpenSubKey("Software\Replay Manager\Replay Saver").GetValue("ID1on1"))
         ReplayManager.Enabled = False
         Assert.Equal(Left, Games.Play(Games.OneOnOne))
         Assert.True(Games.Polling.IsAlive)
