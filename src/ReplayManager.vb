@@ -324,10 +324,10 @@ Public Class ReplayManager
                         ' exception is swallowed and the replay is filed as if the map list were
                         ' off.
                         Dim inputstream As New FileStream("maplist.txt", FileMode.Open, FileAccess.Read)
-                        Dim I As StreamReader = New StreamReader(inputstream)
+                        Dim Reader As StreamReader = New StreamReader(inputstream)
                         Dim TMapName As String
                         Do
-                            TMapName = I.ReadLine()
+                            TMapName = Reader.ReadLine()
                             If TMapName = Replay.MapName Then
                                 Found = True
                                 Exit Do
@@ -610,13 +610,13 @@ Public Class ReplayManager
     Private Shared Function CompileString(ByRef S As String)
         Try
             Do While 1 <> 0
-                Dim Continue1 As Integer = S.IndexOf("&")
-                If Continue1 >= 0 Then
+                Dim GroupStart As Integer = S.IndexOf("&")
+                If GroupStart >= 0 Then
                     ' Each pass takes the text between the first "&" and the next one and repeats
                     ' it once per team or player. With two teams of two, " %p1.*% (%sr1.*%)"
                     ' becomes " %p1.1% (%sr1.1%) %p1.2% (%sr1.2%)". A group with no wildcard
                     ' expands to nothing and is dropped.
-                    Dim A As String = S.Substring(Continue1 + 1, S.IndexOf("&", Continue1 + 1) - Continue1 - 1)
+                    Dim A As String = S.Substring(GroupStart + 1, S.IndexOf("&", GroupStart + 1) - GroupStart - 1)
                     Dim B As String = ""
                     If A.IndexOf("*.*") >= 0 Then
                         For i As Integer = 0 To Replay.Teams.Count - 1
@@ -637,7 +637,7 @@ Public Class ReplayManager
                     End If
                     ' The "+ 2" skips both "&" markers. A missing closing "&" makes Substring
                     ' throw, and that lands in the catch below.
-                    S = S.Substring(0, Continue1) & B & S.Substring(Continue1 + A.Length + 2)
+                    S = S.Substring(0, GroupStart) & B & S.Substring(GroupStart + A.Length + 2)
                 Else
                     Exit Do
                 End If
@@ -646,9 +646,9 @@ Public Class ReplayManager
             ' Scanning goes on behind each substituted text, so a "%" in a name is kept as it is.
             Dim Expanded As Integer = 0
             Do While 1 <> 0
-                Dim Continue2 As Integer = S.IndexOf("%", Expanded)
-                If Continue2 >= 0 Then
-                    Dim A As String = S.Substring(Continue2 + 1, S.IndexOf("%", Continue2 + 1) - Continue2 - 1)
+                Dim TokenStart As Integer = S.IndexOf("%", Expanded)
+                If TokenStart >= 0 Then
+                    Dim A As String = S.Substring(TokenStart + 1, S.IndexOf("%", TokenStart + 1) - TokenStart - 1)
                     Dim B As String = ""
                     If A = "id" Then
                         ' Every %id% in a folder or filename pattern takes the current counter for
@@ -729,8 +729,8 @@ Public Class ReplayManager
                     End If
                     ' Tokens not matched above leave B empty, so an unknown %token% is removed
                     ' from the name.
-                    S = S.Substring(0, Continue2) & B & S.Substring(Continue2 + A.Length + 2)
-                    Expanded = Continue2 + Len(B)
+                    S = S.Substring(0, TokenStart) & B & S.Substring(TokenStart + A.Length + 2)
+                    Expanded = TokenStart + Len(B)
                 Else
                     Exit Do
                 End If

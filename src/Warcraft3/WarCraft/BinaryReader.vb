@@ -19,11 +19,11 @@ Namespace Global.Warcraft3.WarCraft
         End Function
 
         Public Function ReadLittleEndianString() As String
-            Dim ReadString As String
+            Dim Result As String
             For i As Integer = 0 To 3
-                ReadString = Chr(ReadByte) & ReadString
+                Result = Chr(ReadByte) & Result
             Next
-            Return ReadString
+            Return Result
         End Function
 
     End Class
