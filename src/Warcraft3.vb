@@ -258,9 +258,9 @@ Public Class FileReplay
 
         If _BNetTournament Then
             _Players(Playerindex).ComputerPlayer = False
-            _Players(Playerindex).TeamID = CInt(Playerindex Mod 2)
+            _Players(Playerindex).TeamID = Playerindex Mod 2
             _Players(Playerindex).Observer = False
-            _Players(Playerindex).ColorIndex = CInt(Playerindex)
+            _Players(Playerindex).ColorIndex = Playerindex
             _Players(Playerindex).WebColor = GetWebColor(_Players(Playerindex).ColorIndex)
             _Players(Playerindex).Color = GetColor(_Players(Playerindex).ColorIndex)
             _Players(Playerindex).AIStrength = "Normal"
