@@ -35,7 +35,7 @@ Public Class ChatlogForm
             rtbChatlog.AppendText(chatMsg.Player.Name)
 
             rtbChatlog.SelectionColor = Color.White
-            rtbChatlog.AppendText(": " & chatMsg.Message & Chr(13) & Chr(10))
+            rtbChatlog.AppendText(": " & chatMsg.Message & vbCrLf)
         Next
 
         ' Clears the selection so the log opens at the top with nothing highlighted.

@@ -78,7 +78,7 @@ Public Class ReplayBrowserForm
     ''' </summary>
     Private Sub AddLine(ByVal Text As String, ByVal LineColor As Color)
         rtbDetails.SelectionColor = LineColor
-        rtbDetails.AppendText(Text & Chr(13) & Chr(10))
+        rtbDetails.AppendText(Text & vbCrLf)
     End Sub
 
     Private Sub btnChatlog_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnChatlog.Click

@@ -159,8 +159,8 @@ Public Class FileReplay
             _BinaryStream.Position += 6
             _BinaryStream.Position += 10
             _MapName = GetMapInfo(_BinaryStream, MyBinaryReader)
-            _CreatorName = _MapName.Split(Chr(0))(1)
-            _MapName = _MapName.Split(Chr(0))(0)
+            _CreatorName = _MapName.Split(ControlChars.NullChar)(1)
+            _MapName = _MapName.Split(ControlChars.NullChar)(0)
             _BinaryStream.Position += 4
             _BinaryStream.Position += 4
             _BinaryStream.Position += 4
