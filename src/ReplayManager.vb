@@ -134,7 +134,7 @@ Public Class ReplayManager
     End Sub
 
     Private Shared Sub LastReplayCheck()
-        Do While 1 <> 0
+        Do
             Thread.Sleep(2000)
             ' A replay is processed when LastReplay.w3g exists and either no write time is
             ' recorded or its write time differs from the recorded one.
@@ -609,7 +609,7 @@ Public Class ReplayManager
     ''' </summary>
     Private Shared Function CompileString(ByRef S As String)
         Try
-            Do While 1 <> 0
+            Do
                 Dim GroupStart As Integer = S.IndexOf("&")
                 If GroupStart >= 0 Then
                     ' Each pass takes the text between the first "&" and the next one and repeats
@@ -645,7 +645,7 @@ Public Class ReplayManager
 
             ' Scanning goes on behind each substituted text, so a "%" in a name is kept as it is.
             Dim Expanded As Integer = 0
-            Do While 1 <> 0
+            Do
                 Dim TokenStart As Integer = S.IndexOf("%", Expanded)
                 If TokenStart >= 0 Then
                     Dim A As String = S.Substring(TokenStart + 1, S.IndexOf("%", TokenStart + 1) - TokenStart - 1)
